@@ -318,7 +318,7 @@ Public Class _Default
                 strHtml.Append("</td>")
 
                 strHtml.Append("<td class=""title"">")
-                Select Case groupAlertDocumentBatchList(loopBatchType).BatchTypeName
+                Select Case groupAlertDocumentBatchList(loopBatchType).BatchTypeID
                     Case 3, 46
                         strHtml.Append(lblToInventory.Text)
                     Case Else

@@ -117,11 +117,12 @@ CREATE TABLE vendor (
   VendorName VARCHAR(100) NOT NULL
 );
 
--- Status 1: not approved, 2: approved.
+-- InventoryID: the inventory the batch is for (where a transfer batch goes). Status 1: not approved, 2: approved.
 CREATE TABLE documentbatch (
   DocumentBatchID INT NOT NULL,
   ShopID INT NOT NULL,
   BatchTypeID INT NOT NULL,
+  InventoryID INT NOT NULL,
   BatchNumber VARCHAR(50) NOT NULL,
   BatchDate DATE NOT NULL,
   BatchStatus INT NOT NULL,

@@ -40,7 +40,7 @@ Namespace POSInventoryPOROModule
             Dim groups As New List(Of GroupOfAlertDocumentBatch_Data)
             Dim dt As DataTable = objDB.List("SELECT b.BatchTypeID, IF(@p0 = 2, t.NameTH, t.NameEN) AS BatchTypeName, b.DocumentBatchID, b.ShopID, b.BatchNumber," &
                                              " i.InventoryName, b.BatchDate, b.BatchNote FROM documentbatch b" &
-                                             " INNER JOIN documenttype t ON t.DocumentTypeID = b.BatchTypeID INNER JOIN inventory i ON i.InventoryID = b.ShopID" &
+                                             " INNER JOIN documenttype t ON t.DocumentTypeID = b.BatchTypeID INNER JOIN inventory i ON i.InventoryID = b.InventoryID" &
                                              " WHERE b.ShopID = @p1 AND b.BatchStatus = 1 ORDER BY b.BatchTypeID, b.BatchDate, b.DocumentBatchID", objCnn, langID, invID)
             For Each row As DataRow In dt.Rows
                 If groups.Count = 0 OrElse groups.Last.BatchTypeID <> row("BatchTypeID") Then
