@@ -10,11 +10,12 @@ RUN=$ROOT/.run
 stop() {
     for name in nginx mono mariadb; do
         if [ -f "$RUN/$name.pid" ]; then
-            kill "$(cat "$RUN/$name.pid")" 2>/dev/null || true
+            pid=$(cat "$RUN/$name.pid")
+            kill "$pid" 2>/dev/null || true
+            while kill -0 "$pid" 2>/dev/null; do sleep 0.2; done
             rm -f "$RUN/$name.pid"
         fi
     done
-    sleep 1
 }
 stop
 [ "${1:-}" = stop ] && exit 0
@@ -34,8 +35,8 @@ mkdir -p "$RUN"
 if [ ! -d "$RUN/db/mysql" ]; then
     mariadb-install-db --no-defaults --datadir="$RUN/db" --user=root --auth-root-authentication-method=socket >"$RUN/mariadb-install.log"
 fi
-mariadbd --no-defaults --datadir="$RUN/db" --socket="$RUN/mysqld.sock" --bind-address=127.0.0.1 --port=3307 \
-    --user=root --pid-file="$RUN/mariadb.pid" --log-error="$RUN/mariadb.log" &
+setsid mariadbd --no-defaults --datadir="$RUN/db" --socket="$RUN/mysqld.sock" --bind-address=127.0.0.1 --port=3307 \
+    --user=root --pid-file="$RUN/mariadb.pid" --log-error="$RUN/mariadb.log" >/dev/null 2>&1 &
 for _ in $(seq 60); do
     [ -S "$RUN/mysqld.sock" ] && mariadb --socket="$RUN/mysqld.sock" -e "SELECT 1" >/dev/null 2>&1 && break
     sleep 1
