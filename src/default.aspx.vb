@@ -18,6 +18,7 @@ Public Class _Default
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If User.Identity.IsAuthenticated Then
             objCnn = objDB.EstablishConnection
+            Dim dtStaff As DataTable = objDB.List("SELECT StaffID, StaffRoleID FROM staffs WHERE UserName=@p0", objCnn, User.Identity.Name)
 
             If Not Request.QueryString("LangID") Is Nothing And IsNumeric(Request.QueryString("LangID")) Then
                 langID = CInt(Request.QueryString("LangID"))
@@ -26,13 +27,13 @@ Public Class _Default
             End If
 
             If Not Request.QueryString("StaffID") Is Nothing And IsNumeric(Request.QueryString("StaffID")) Then
-                staffID = CInt(Request.QueryString("StaffID"))
+                staffID = CInt(dtStaff.Rows(0)("StaffID"))
             Else
                 Response.Redirect("logout.aspx")
             End If
 
             If Not Request.QueryString("StaffRoleID") Is Nothing And IsNumeric(Request.QueryString("StaffRoleID")) Then
-                staffRoleID = CInt(Request.QueryString("StaffRoleID"))
+                staffRoleID = CInt(dtStaff.Rows(0)("StaffRoleID"))
             Else
                 Response.Redirect("logout.aspx")
             End If

@@ -15,9 +15,14 @@ Public Class ControlPanelTests
         Assert.Contains("<span>วัตถุดิบ</span>", thai)
         Assert.Contains("<span>รอบใบเบิก</span>", thai)
 
-        Dim role2 As String = Page("LangID=1&StaffID=3&StaffRoleID=2&InvenID=2")
-        Assert.Contains("<a href=""Report/Vendor.aspx?Action=1&LangID=1&StaffID=3&StaffRoleID=2&InvenID=2"" ><img src=""images/icon/15099.png""", role2)
-        Assert.DoesNotContain("Stock count", role2)
+        Try
+            Sql("UPDATE staffs SET StaffID = 3, StaffRoleID = 2")
+            Dim role2 As String = Page("LangID=1&StaffID=1&StaffRoleID=1&InvenID=2")
+            Assert.Contains("<a href=""Report/Vendor.aspx?Action=1&LangID=1&StaffID=3&StaffRoleID=2&InvenID=2"" ><img src=""images/icon/15099.png""", role2)
+            Assert.DoesNotContain("Stock count", role2)
+        Finally
+            Sql("UPDATE staffs SET StaffID = 1, StaffRoleID = 1")
+        End Try
     End Sub
 
     <Fact>

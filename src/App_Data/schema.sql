@@ -15,6 +15,14 @@ CREATE TABLE inventory (
 );
 INSERT INTO inventory VALUES (1, 'Head Office'), (2, 'Branch 1'), (3, 'Branch 2');
 
+-- The staff behind each sign-in name (the users in web.config), with their role.
+CREATE TABLE staffs (
+  StaffID INT NOT NULL PRIMARY KEY,
+  StaffRoleID INT NOT NULL,
+  UserName VARCHAR(50) NOT NULL UNIQUE
+);
+INSERT INTO staffs VALUES (1, 1, 'staff');
+
 CREATE TABLE staffroleinventory (
   StaffRoleID INT NOT NULL,
   InventoryID INT NOT NULL,
