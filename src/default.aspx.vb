@@ -350,7 +350,7 @@ Public Class _Default
                     strHtml.Append("<td><a " & csName & " href=""" & SetURLNotApprove(groupAlertDocumentBatchList(loopBatchType).BatchTypeID, 0, 0, groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).DocumentBatchID, groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).ShopID) & """>" & groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).BatchNumber & "</a></td>")
                     strHtml.Append("<td>" & groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).InventoryName & "</td>")
                     strHtml.Append("<td>" & groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).BatchDate.ToString("dd/MM/yyyy", InvC) & "</td>")
-                    strHtml.Append("<td>" & groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).BatchNote & "</td>")
+                    strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).BatchNote) & "</td>")
                     strHtml.Append("</tr>")
                 Next
                 strHtml.Append("</tbody>")
@@ -431,9 +431,9 @@ Public Class _Default
                     End Select
 
                     strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentDate.ToString("dd/MM/yyyy", InvC) & "</td>")
-                    strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).InvoiceRef & "</td>")
-                    strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNote & "</td>")
-                    strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).VendorName & "</td>")
+                    strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).InvoiceRef) & "</td>")
+                    strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNote) & "</td>")
+                    strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).VendorName) & "</td>")
                     strHtml.Append("</tr>")
                 Next
                 strHtml.Append("</tbody>")
@@ -498,9 +498,9 @@ Public Class _Default
                     strHtml.Append("<td><a href=""" & SetURLNotApprove(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchShopID) & """>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNumber.ToString & "</a></td>")
                     strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).FromInventoryName & "</td>")
                     strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentDate.ToString("dd/MM/yyyy", InvC) & "</td>")
-                    strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).VendorName & "</td>")
-                    strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).InvoiceRef & "</td>")
-                    strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNote & "</td>")
+                    strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).VendorName) & "</td>")
+                    strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).InvoiceRef) & "</td>")
+                    strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNote) & "</td>")
                     strHtml.Append("<td style=""text-align:center;""><a " & SetURLOtherInventory(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentStatus, InvId, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).FromInventoryID) & ">" & lblClick.Text & "</a></td>")
                     strHtml.Append("</tr>")
                 Next
@@ -562,8 +562,8 @@ Public Class _Default
                     strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).FromInventoryName.ToString & "</td>")
                     strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentDate.ToString("dd/MM/yyyy", InvC) & "</td>")
                     strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ApproveDateTime.ToString("dd/MM/yyyy HH:mm:ss", InvC) & "</td>")
-                    strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).InvoiceRef & "</td>")
-                    strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNote & "</td>")
+                    strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).InvoiceRef) & "</td>")
+                    strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNote) & "</td>")
                     strHtml.Append("</tr>")
                 Next
                 strHtml.Append("</tbody>")

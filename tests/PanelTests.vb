@@ -24,7 +24,7 @@ Public Class PanelTests
         Dim html As String = Panel(Page(Query), "NotApprove")
         Assert.Contains("<span>Purchase order (2)</span>", html)
         Assert.Contains("<span>Transfer (2)</span>", html)
-        Assert.Contains("<a  href=""Inventory/PurchaseDocument.aspx?Action=2" & Pms & "&DocumentID=1&DocumentShopID=1"">PO-001</a></td><td>Head Office</td><td>03/12/2026</td><td>INV-1</td><td>first order</td><td>Fresh Foods</td>", html)
+        Assert.Contains("<a  href=""Inventory/PurchaseDocument.aspx?Action=2" & Pms & "&DocumentID=1&DocumentShopID=1"">PO-001</a></td><td>Head Office</td><td>03/12/2026</td><td>INV-1</td><td>first &lt;i&gt;order&lt;/i&gt;</td><td>Fresh Foods</td>", html)
         Assert.Contains("<a  href=""Inventory/PurchaseDocument_New.aspx?Action=2" & Pms & "&DocumentID=2&DocumentShopID=1"">PO-002</a>", html)
         Assert.Contains("<a  href=""Inventory/TransferDocument.aspx?Action=2&DocumentTypeID=3&RequestDocumentTypeID=17" & Pms & "&DocumentID=3&DocumentShopID=1"">TR-003</a></td><td>Branch 1</td>", html)
         Assert.Contains("<a  href=""Inventory/PackingManagement.aspx?Action=6&DocumentTypeID=3&RequestDocumentTypeID=17" & Pms & "&DocumentID=1&DocumentShopID=1"">TR-004</a>", html)

@@ -15,7 +15,7 @@ INSERT INTO documentbatch VALUES
 INSERT INTO document (DocumentID, ShopID, DocumentTypeID, DocumentNumber, DocumentDate, DocumentStatus, ReceiveStatus,
                       ToInventoryID, VendorID, InvoiceRef, DocumentNote, ApproveDateTime, DocumentBatchID, DocumentBatchShopID, DocumentHeader) VALUES
   -- not approved at inventory 1
-  (1, 1, 1, 'PO-001', '2026-12-03', 1, 0, 0, 1, 'INV-1', 'first order', NULL, 0, 0, 0),
+  (1, 1, 1, 'PO-001', '2026-12-03', 1, 0, 0, 1, 'INV-1', 'first <i>order</i>', NULL, 0, 0, 0),
   (2, 1, 1, 'PO-002', '2026-12-04', 1, 0, 0, 1, '', '', NULL, 0, 0, 1),
   (3, 1, 3, 'TR-003', '2026-12-05', 1, 0, 2, 0, '', '', NULL, 0, 0, 0),
   (4, 1, 3, 'TR-004', '2026-12-05', 1, 0, 3, 0, '', '', NULL, 1, 1, 0),
