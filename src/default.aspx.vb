@@ -575,6 +575,10 @@ Public Class _Default
         OtherBranch.InnerHtml = strHtml.ToString
     End Sub
 
+    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
+        objCnn.Close()
+    End Sub
+
     Protected WithEvents menu As Global.UserControl_Menu
     Protected WithEvents cpanel As Global.System.Web.UI.HtmlControls.HtmlGenericControl
     Protected WithEvents lblDocumentNumber As Global.System.Web.UI.WebControls.Label

@@ -63,7 +63,7 @@ Public Class ControlPanelTests
     End Sub
 
     <Fact>
-    Public Sub EachLoad_ClearsThatStaffsOpenRecords_SavesThePath_AddsMissingProperties()
+    Public Sub EachLoad_ClearsThatStaffsOpenRecords_SavesThePath_AddsMissingProperties_ReleasesItsConnection()
         Sql("INSERT INTO staffaccessdocument VALUES (1, 1, 1), (2, 2, 1)")
         Sql("INSERT INTO staffaccessdocumentbatch VALUES (1, 1, 1), (2, 2, 1)")
         Sql("UPDATE programproperty SET PropertyValue = '' WHERE PropertyName = 'InventoryPhysicalPath'")
@@ -76,5 +76,9 @@ Public Class ControlPanelTests
         Assert.NotEqual(0L, Sql("SELECT COUNT(*) FROM staffaccessdocumentbatch WHERE StaffID = 2"))
         Assert.EndsWith("/src/", CStr(Sql("SELECT PropertyValue FROM programproperty WHERE PropertyName = 'InventoryPhysicalPath'")))
         Assert.Equal("101:5,102:0", CStr(Sql("SELECT GROUP_CONCAT(DocumentTypeID, ':', PropertyValue ORDER BY DocumentTypeID) FROM documenttypeproperty")))
+        For i As Integer = 1 To 5
+            Page(Role1)
+        Next
+        Assert.Equal(1L, Sql("SELECT COUNT(*) FROM information_schema.processlist WHERE USER = 'inventory' AND ID <> CONNECTION_ID()"))
     End Sub
 End Class
