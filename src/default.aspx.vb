@@ -666,7 +666,7 @@ Public Class _Default
             Case POSInventoryPOROModule.ObjectType.PrepareOrder
                 targetWindow = " href=""Inventory/ReceiveFromTransfer.aspx?Action=4&DocumentTypeID=1001&RequestDocumentTypeID=1002&TranferDocumentTypeID=1000" & pms_url & urlTemp & """"
             Case Else
-                targetWindow = "#"
+                targetWindow = " href=""#"""
         End Select
 
         SetURLOtherInventory = targetWindow

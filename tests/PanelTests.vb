@@ -48,7 +48,7 @@ Public Class PanelTests
         Assert.Contains("<span>Transfer with cost (1)</span>", html)
         Assert.Contains("<a  href=""Inventory/ReceiveFromTransfer.aspx?Action=4&DocumentTypeID=25&RequestDocumentTypeID=17&TranferDocumentTypeID=3" & Pms & "&DocumentID=10&DocumentShopID=2&DocumentStatus=2&InvID=1&RefDocumentShopID=2"">TR-010</a></td><td>Branch 1</td><td>06/12/2026</td><td>06/12/2026 10:30:00</td><td>REF-10</td><td>from branch 1</td>", html)
         Assert.Contains("<a  href=""Inventory/ReceiveFromTransferWithCostDocument.aspx?Action=4&DocumentTypeID=47&RequestDocumentTypeID=17&TranferDocumentTypeID=46" & Pms & "&DocumentID=11&DocumentShopID=3&DocumentStatus=2&InvID=1&RefDocumentShopID=3"">TC-011</a>", html)
-        Assert.Contains("<a #>RC-014</a>", html)
+        Assert.Contains("<a  href=""#"">RC-014</a>", html)
         Assert.DoesNotContain("TR-009", html)
         Assert.DoesNotContain("TR-012", html)
         Assert.DoesNotContain("TR-013", html)
