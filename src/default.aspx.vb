@@ -11,7 +11,6 @@ Public Class _Default
     Private staffRoleID As Integer = 2
     Dim ListLangData As New List(Of pRoMiSeLanguage.Language_Data)
     Dim pms_url As String = ""
-    Dim docData As POSInventoryPOROModule.DocumentTypeFromTransferGroup_Data
     Dim objInv As POSInventoryPOROModule.POSInventoryPOROModule
     Dim ReceiveSetting As New ClsWebInventory.PropertyValue_Data
 
@@ -49,7 +48,6 @@ Public Class _Default
             ClsWebInventory.InventoryUtil.SaveInventoryPhysicalPath(objDB, objCnn, Request.PhysicalApplicationPath)
 
             Dim listObjcts As New List(Of ClsWebInventory.PermissionGroup_Data)
-            docData = New POSInventoryPOROModule.DocumentTypeFromTransferGroup_Data
             objInv = New POSInventoryPOROModule.POSInventoryPOROModule(objDB, objCnn, staffID, InvId, langID)
             ReceiveSetting = ClsWebInventory.Shops.GetPropertyValue(objDB, objCnn)
             ClsWebInventory.Shops.ClearCurrentStaffAccessDocument(objDB, objCnn, staffID)
@@ -67,9 +65,6 @@ Public Class _Default
             SetLanguage()
 
             If Not Me.Page.IsPostBack Then
-                Dim lb3Name As String = ""
-                Dim lb2Name As String = ""
-                Dim lb1Name As String = ""
                 Dim AddInvName As String = ""
                 Dim strHtml As New System.Text.StringBuilder
                 If listObjcts.Count > 0 Then
@@ -294,12 +289,8 @@ Public Class _Default
     End Sub
 
     Private Sub SearchNotApproveDocumentBatch(inventoryId As Integer)
-        Dim sql As String = ""
         Dim groupAlertDocumentBatchList As New List(Of POSInventoryPOROModule.GroupOfAlertDocumentBatch_Data)
         groupAlertDocumentBatchList = objInv.ListAlertNotApproveDocumentBatch(inventoryId)
-        Dim intNo As Integer = 1
-        Dim targetWindow As String = ""
-        Dim strBatchType As String = ""
         Dim strHtml As New System.Text.StringBuilder
 
         If groupAlertDocumentBatchList.Count > 0 Then
@@ -363,12 +354,8 @@ Public Class _Default
     End Sub
 
     Public Sub SearchNotApproveDocument(inventoryId As Integer)
-        Dim sql As String = ""
         Dim groupAlertDocumentFromOtherInventoryList As New List(Of POSInventoryPOROModule.GroupOfAlertDocumentFromOtherInventory_Data)
         groupAlertDocumentFromOtherInventoryList = objInv.ListAlertNotApproveDocument(inventoryId)
-        Dim intNo As Integer = 1
-        Dim targetWindow As String = ""
-        Dim strDocumentType As String = ""
         Dim strHtml As New System.Text.StringBuilder
 
         If groupAlertDocumentFromOtherInventoryList.Count > 0 Then
@@ -445,12 +432,8 @@ Public Class _Default
         NotApprove.InnerHtml = strHtml.ToString
     End Sub
     Public Sub SearchNotRecievePODocument(inventoryId As Integer)
-        Dim sql As String = ""
         Dim groupAlertDocumentFromOtherInventoryList As New List(Of POSInventoryPOROModule.GroupOfAlertDocumentFromOtherInventory_Data)
         groupAlertDocumentFromOtherInventoryList = objInv.ListAlertNotReceivePODocument(inventoryId)
-        Dim intNo As Integer = 1
-        Dim targetWindow As String = ""
-        Dim strDocumentType As String = ""
         Dim strHtml As New System.Text.StringBuilder
 
         If groupAlertDocumentFromOtherInventoryList.Count > 0 Then
@@ -513,12 +496,8 @@ Public Class _Default
         PODocument.InnerHtml = strHtml.ToString
     End Sub
     Public Sub SearchDocumentFromOtherInventory(inventoryId As Integer)
-        Dim sql As String = ""
         Dim groupAlertDocumentFromOtherInventoryList As New List(Of POSInventoryPOROModule.GroupOfAlertDocumentFromOtherInventory_Data)
         groupAlertDocumentFromOtherInventoryList = objInv.ListAlertDocumentFromOtherInventory(inventoryId)
-        Dim intNo As Integer = 0
-        Dim targetWindow As String = ""
-        Dim strDocumentType As String = ""
         Dim strHtml As New System.Text.StringBuilder
 
         If groupAlertDocumentFromOtherInventoryList.Count > 0 Then
@@ -611,7 +590,6 @@ Public Class _Default
         Try
             Dim langName As String = ""
             Dim dirLang As String = ""
-            Dim xCount As Integer = 0
             langName = "Language02.xml"
             dirLang = Request.PhysicalApplicationPath
             dirLang += "\Resources\"
