@@ -47,7 +47,7 @@ Public Class _Default
             ClsWebInventory.Shops.InventoryDefault(objDB, objCnn, staffRoleID, searchList, strShopPermission)
             ClsWebInventory.InventoryUtil.SaveInventoryPhysicalPath(objDB, objCnn, Request.PhysicalApplicationPath)
 
-            Dim listObjcts As New List(Of ClsWebInventory.PermissionGroup_Data)
+            Dim listObjcts As List(Of ClsWebInventory.PermissionGroup_Data)
             objInv = New POSInventoryPOROModule.POSInventoryPOROModule(objDB, objCnn, staffID, InvId, langID)
             ReceiveSetting = ClsWebInventory.Shops.GetPropertyValue(objDB, objCnn)
             ClsWebInventory.Shops.ClearCurrentStaffAccessDocument(objDB, objCnn, staffID)
@@ -289,15 +289,14 @@ Public Class _Default
     End Sub
 
     Private Sub SearchNotApproveDocumentBatch(inventoryId As Integer)
-        Dim groupAlertDocumentBatchList As New List(Of POSInventoryPOROModule.GroupOfAlertDocumentBatch_Data)
-        groupAlertDocumentBatchList = objInv.ListAlertNotApproveDocumentBatch(inventoryId)
+        Dim groupAlertDocumentBatchList As List(Of POSInventoryPOROModule.GroupOfAlertDocumentBatch_Data) = objInv.ListAlertNotApproveDocumentBatch(inventoryId)
         Dim strHtml As New System.Text.StringBuilder
 
         If groupAlertDocumentBatchList.Count > 0 Then
             For loopBatchType As Integer = 0 To groupAlertDocumentBatchList.Count - 1
                 strHtml.Append("<div class=""panel"">")
                 strHtml.Append("<h3 id=""" & groupAlertDocumentBatchList(loopBatchType).BatchTypeID & """ class=""title jpane-toggler"">")
-                strHtml.Append("<span>" & groupAlertDocumentBatchList(loopBatchType).BatchTypeName.ToString & " (" & groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList.Count & ")</span></h3>")
+                strHtml.Append("<span>" & groupAlertDocumentBatchList(loopBatchType).BatchTypeName & " (" & groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList.Count & ")</span></h3>")
                 strHtml.Append("<div class=""jpane-slider"">")
                 strHtml.Append("<table class=""adminlist"">")
                 strHtml.Append("<thead>")
@@ -354,15 +353,14 @@ Public Class _Default
     End Sub
 
     Public Sub SearchNotApproveDocument(inventoryId As Integer)
-        Dim groupAlertDocumentFromOtherInventoryList As New List(Of POSInventoryPOROModule.GroupOfAlertDocumentFromOtherInventory_Data)
-        groupAlertDocumentFromOtherInventoryList = objInv.ListAlertNotApproveDocument(inventoryId)
+        Dim groupAlertDocumentFromOtherInventoryList As List(Of POSInventoryPOROModule.GroupOfAlertDocumentFromOtherInventory_Data) = objInv.ListAlertNotApproveDocument(inventoryId)
         Dim strHtml As New System.Text.StringBuilder
 
         If groupAlertDocumentFromOtherInventoryList.Count > 0 Then
             For loopDocType As Integer = 0 To groupAlertDocumentFromOtherInventoryList.Count - 1
                 strHtml.Append("<div class=""panel"">")
                 strHtml.Append("<h3 id=""" & groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID & """ class=""title jpane-toggler"">")
-                strHtml.Append("<span>" & groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeName.ToString & " (" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList.Count & ")</span></h3>")
+                strHtml.Append("<span>" & groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeName & " (" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList.Count & ")</span></h3>")
                 strHtml.Append("<div class=""jpane-slider"">")
                 strHtml.Append("<table class=""adminlist"">")
                 strHtml.Append("<thead>")
@@ -409,7 +407,7 @@ Public Class _Default
                     End Select
                     strHtml.Append("<tr>")
                     strHtml.Append("<td style=""text-align:center;"">" & (i + 1) & ".</td>")
-                    strHtml.Append("<td><a " & csName & " href=""" & SetURLNotApprove(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchShopID) & """>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNumber.ToString & "</a></td>")
+                    strHtml.Append("<td><a " & csName & " href=""" & SetURLNotApprove(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchShopID) & """>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNumber & "</a></td>")
                     Select Case groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID
                         Case 3, 46
                             strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ToInventoryName & "</td>")
@@ -432,15 +430,14 @@ Public Class _Default
         NotApprove.InnerHtml = strHtml.ToString
     End Sub
     Public Sub SearchNotRecievePODocument(inventoryId As Integer)
-        Dim groupAlertDocumentFromOtherInventoryList As New List(Of POSInventoryPOROModule.GroupOfAlertDocumentFromOtherInventory_Data)
-        groupAlertDocumentFromOtherInventoryList = objInv.ListAlertNotReceivePODocument(inventoryId)
+        Dim groupAlertDocumentFromOtherInventoryList As List(Of POSInventoryPOROModule.GroupOfAlertDocumentFromOtherInventory_Data) = objInv.ListAlertNotReceivePODocument(inventoryId)
         Dim strHtml As New System.Text.StringBuilder
 
         If groupAlertDocumentFromOtherInventoryList.Count > 0 Then
             For loopDocType As Integer = 0 To groupAlertDocumentFromOtherInventoryList.Count - 1
                 strHtml.Append("<div class=""panel"">")
                 strHtml.Append("<h3 id=""" & groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID & """ class=""title jpane-toggler"">")
-                strHtml.Append("<span>" & groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeName.ToString & " (" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList.Count & ")</span></h3>")
+                strHtml.Append("<span>" & groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeName & " (" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList.Count & ")</span></h3>")
                 strHtml.Append("<div class=""jpane-slider"">")
                 strHtml.Append("<table class=""adminlist"">")
                 strHtml.Append("<thead>")
@@ -478,7 +475,7 @@ Public Class _Default
                     strHtml.Append("<tr>")
                     strHtml.Append("<td style=""text-align:center;"">" & (i + 1) & ".</td>")
 
-                    strHtml.Append("<td><a href=""" & SetURLNotApprove(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchShopID) & """>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNumber.ToString & "</a></td>")
+                    strHtml.Append("<td><a href=""" & SetURLNotApprove(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchShopID) & """>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNumber & "</a></td>")
                     strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).FromInventoryName & "</td>")
                     strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentDate.ToString("dd/MM/yyyy", InvC) & "</td>")
                     strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).VendorName) & "</td>")
@@ -496,15 +493,14 @@ Public Class _Default
         PODocument.InnerHtml = strHtml.ToString
     End Sub
     Public Sub SearchDocumentFromOtherInventory(inventoryId As Integer)
-        Dim groupAlertDocumentFromOtherInventoryList As New List(Of POSInventoryPOROModule.GroupOfAlertDocumentFromOtherInventory_Data)
-        groupAlertDocumentFromOtherInventoryList = objInv.ListAlertDocumentFromOtherInventory(inventoryId)
+        Dim groupAlertDocumentFromOtherInventoryList As List(Of POSInventoryPOROModule.GroupOfAlertDocumentFromOtherInventory_Data) = objInv.ListAlertDocumentFromOtherInventory(inventoryId)
         Dim strHtml As New System.Text.StringBuilder
 
         If groupAlertDocumentFromOtherInventoryList.Count > 0 Then
             For loopDocType As Integer = 0 To groupAlertDocumentFromOtherInventoryList.Count - 1
                 strHtml.Append("<div class=""panel"">")
                 strHtml.Append("<h3 id=""" & groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID & """ class=""title jpane-toggler"">")
-                strHtml.Append("<span>" & groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeName.ToString & " (" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList.Count & ")</span></h3>")
+                strHtml.Append("<span>" & groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeName & " (" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList.Count & ")</span></h3>")
                 strHtml.Append("<div class=""jpane-slider"">")
                 strHtml.Append("<table class=""adminlist"">")
                 strHtml.Append("<thead>")
@@ -537,8 +533,8 @@ Public Class _Default
                     strHtml.Append("<tr>")
                     strHtml.Append("<td style=""text-align:center;"">" & (i + 1) & ".</td>")
 
-                    strHtml.Append("<td><a " & SetURLOtherInventory(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentStatus, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ToInventoryID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).FromInventoryID) & ">" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNumber.ToString & "</a></td>")
-                    strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).FromInventoryName.ToString & "</td>")
+                    strHtml.Append("<td><a " & SetURLOtherInventory(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentStatus, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ToInventoryID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).FromInventoryID) & ">" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNumber & "</a></td>")
+                    strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).FromInventoryName & "</td>")
                     strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentDate.ToString("dd/MM/yyyy", InvC) & "</td>")
                     strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ApproveDateTime.ToString("dd/MM/yyyy HH:mm:ss", InvC) & "</td>")
                     strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).InvoiceRef) & "</td>")
@@ -621,7 +617,7 @@ Public Class _Default
 
     Public Function SetURLOtherInventory(documentTypeID As Integer, documentID As Integer, documentShopID As Integer, status As Integer, invID As Integer, refDocumentShopID As Integer) As String
         Dim urlTemp As String = "&DocumentID=" & documentID & "&DocumentShopID=" & documentShopID & "&DocumentStatus=" & status & "&InvID=" & invID & "&RefDocumentShopID=" & refDocumentShopID
-        Dim dtTmp As New DataTable
+        Dim dtTmp As DataTable
         Dim reVal As Integer = 0
         Dim targetWindow As String = ""
         Select Case documentTypeID
@@ -658,7 +654,7 @@ Public Class _Default
         Else
             urlTemp = "&DocumentID=" & documentBatchID & "&DocumentShopID=" & documentBatchShopID
         End If
-        Dim dtTmp As New DataTable
+        Dim dtTmp As DataTable
         Select Case documentTypeID
             Case POSInventoryPOROModule.ObjectType.Order
                 dtTmp = objDB.List("SELECT * FROM document WHERE documentid=" & documentID & " AND shopid=" & documentShopID, objCnn)
@@ -749,7 +745,7 @@ Public Class _Default
                 End If
             Case Else
                 If documentTypeID > 100 And documentTypeID < 200 Then
-                    targetWindow = "Inventory/AddReduceStock.aspx?Action=2&DocumentTypeID=" & documentTypeID.ToString & pms_url & urlTemp
+                    targetWindow = "Inventory/AddReduceStock.aspx?Action=2&DocumentTypeID=" & documentTypeID & pms_url & urlTemp
                 Else
                     targetWindow = "#"
                 End If
