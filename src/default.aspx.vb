@@ -310,7 +310,7 @@ Public Class _Default
 
                 strHtml.Append("<td class=""title"">")
                 Select Case groupAlertDocumentBatchList(loopBatchType).BatchTypeID
-                    Case 3, 46
+                    Case POSInventoryPOROModule.ObjectType.Tranfer, POSInventoryPOROModule.ObjectType.TransferWithCost
                         strHtml.Append(lblToInventory.Text)
                     Case Else
                         strHtml.Append(lblInventory.Text)
@@ -374,7 +374,7 @@ Public Class _Default
 
                 strHtml.Append("<td class=""title"">")
                 Select Case groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID
-                    Case 3, 46
+                    Case POSInventoryPOROModule.ObjectType.Tranfer, POSInventoryPOROModule.ObjectType.TransferWithCost
                         strHtml.Append(lblToInventory.Text)
                     Case Else
                         strHtml.Append(lblInventory.Text)
@@ -409,7 +409,7 @@ Public Class _Default
                     strHtml.Append("<td style=""text-align:center;"">" & (i + 1) & ".</td>")
                     strHtml.Append("<td><a " & csName & " href=""" & SetURLNotApprove(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchShopID) & """>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNumber & "</a></td>")
                     Select Case groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID
-                        Case 3, 46
+                        Case POSInventoryPOROModule.ObjectType.Tranfer, POSInventoryPOROModule.ObjectType.TransferWithCost
                             strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ToInventoryName & "</td>")
                         Case Else
                             strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).FromInventoryName & "</td>")
