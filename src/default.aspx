@@ -15,11 +15,11 @@
             <h2><asp:Label ID="lblAlertDocumentBatch" runat="server" /></h2>
             <div id="dvNotApproveBatch" runat="server"></div>
         </div>
-        <h2><asp:Label ID="lb1" runat="server" /></h2>
+        <h2><asp:Label ID="lblNotApprove" runat="server" /></h2>
         <div id="NotApprove" runat="server"></div>
-        <h2><asp:Label ID="lb2" runat="server" /></h2>
+        <h2><asp:Label ID="lblOtherBranch" runat="server" /></h2>
         <div id="OtherBranch" runat="server"></div>
-        <h2><asp:Label ID="lb3" runat="server" /></h2>
+        <h2><asp:Label ID="lblPODocument" runat="server" /></h2>
         <div id="PODocument" runat="server"></div>
         <%-- Column titles: the page copies their texts into the tables of the panels. --%>
         <asp:Label ID="lblDocumentNumber" runat="server" Visible="false" />

@@ -572,11 +572,11 @@ Public Class _Default
     Protected WithEvents lblAlertDocumentBatch As Global.System.Web.UI.WebControls.Label
     Protected WithEvents dvNotApproveBatch As Global.System.Web.UI.HtmlControls.HtmlGenericControl
     Protected WithEvents pnlAlertDocumentBatch As Global.System.Web.UI.HtmlControls.HtmlGenericControl
-    Protected WithEvents lb1 As Global.System.Web.UI.WebControls.Label
+    Protected WithEvents lblNotApprove As Global.System.Web.UI.WebControls.Label
     Protected WithEvents NotApprove As Global.System.Web.UI.HtmlControls.HtmlGenericControl
-    Protected WithEvents lb3 As Global.System.Web.UI.WebControls.Label
+    Protected WithEvents lblPODocument As Global.System.Web.UI.WebControls.Label
     Protected WithEvents PODocument As Global.System.Web.UI.HtmlControls.HtmlGenericControl
-    Protected WithEvents lb2 As Global.System.Web.UI.WebControls.Label
+    Protected WithEvents lblOtherBranch As Global.System.Web.UI.WebControls.Label
     Protected WithEvents OtherBranch As Global.System.Web.UI.HtmlControls.HtmlGenericControl
     Protected WithEvents Footer1 As Global.UserControl_Footer
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
@@ -592,9 +592,9 @@ Public Class _Default
             dirLang += langName
 
             ListLangData = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10011, 2, -1, langID, dirLang)
-            lb1.Text = ListLangData(0).Lang
-            lb2.Text = ListLangData(1).Lang
-            lb3.Text = ListLangData(2).Lang
+            lblNotApprove.Text = ListLangData(0).Lang
+            lblOtherBranch.Text = ListLangData(1).Lang
+            lblPODocument.Text = ListLangData(2).Lang
             lblAlertDocumentBatch.Text = ClsWebInventory.InventoryUtil.GetLangText(ListLangData, 3, "รอบเอกสารที่ยังไม่อนุมัติ")
             ListLangData = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10011, 3, -1, langID, dirLang)
             lblDocumentNumber.Text = ListLangData(0).Lang

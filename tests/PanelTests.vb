@@ -68,15 +68,15 @@ Public Class PanelTests
     <Fact>
     Public Sub TitlesAndColumnHeadings_InEnglishAndThai()
         Dim english As String = Page(Query)
-        Assert.Contains("<span id=""lb1"">Documents not approved</span>", english)
-        Assert.Contains("<span id=""lb2"">Documents from other inventories</span>", english)
-        Assert.Contains("<span id=""lb3"">Purchase orders not received</span>", english)
+        Assert.Contains("<span id=""lblNotApprove"">Documents not approved</span>", english)
+        Assert.Contains("<span id=""lblOtherBranch"">Documents from other inventories</span>", english)
+        Assert.Contains("<span id=""lblPODocument"">Purchase orders not received</span>", english)
         Assert.Contains("<span id=""lblAlertDocumentBatch"">Document batches not approved</span>", english)
         Assert.Contains("<td class=""title"">Document No.</td><td class=""title"">From inventory</td><td class=""title"">Document date</td><td class=""title"">Approve date</td><td class=""title"">Ref. No.</td><td class=""title"">Remark</td>", english)
 
         Dim thai As String = Page("LangID=2&StaffID=1&StaffRoleID=1&InvenID=1")
-        Assert.Contains("<span id=""lb1"">เอกสารที่ยังไม่อนุมัติ</span>", thai)
-        Assert.Contains("<span id=""lb3"">ใบสั่งซื้อที่ยังไม่ได้รับสินค้า</span>", thai)
+        Assert.Contains("<span id=""lblNotApprove"">เอกสารที่ยังไม่อนุมัติ</span>", thai)
+        Assert.Contains("<span id=""lblPODocument"">ใบสั่งซื้อที่ยังไม่ได้รับสินค้า</span>", thai)
         Assert.Contains("<td class=""title"">ผู้จำหน่าย</td></td><td class=""title"">เลขที่อ้างอิง</td>", thai)
         Assert.Contains("<span>ใบสั่งซื้อ (2)</span>", thai)
     End Sub
