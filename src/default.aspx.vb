@@ -326,18 +326,18 @@ Public Class _Default
                 strHtml.Append("</tr>")
                 strHtml.Append("</thead>")
                 strHtml.Append("<tbody>")
-                Dim csName As String = ""
+                Dim targetWindow As String = ""
                 For i As Integer = 0 To groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList.Count - 1
                     Select Case groupAlertDocumentBatchList(loopBatchType).BatchTypeID
                         Case POSInventoryPOROModule.ObjectType.MonthlySale, POSInventoryPOROModule.ObjectType.DailySale, POSInventoryPOROModule.ObjectType.WeeklySale
-                            csName = "target=""_blank"""
+                            targetWindow = "target=""_blank"""
 
                         Case Else
-                            csName = ""
+                            targetWindow = ""
                     End Select
                     strHtml.Append("<tr>")
                     strHtml.Append("<td style=""text-align:center;"">" & (i + 1) & ".</td>")
-                    strHtml.Append("<td><a " & csName & " href=""" & SetURLNotApprove(groupAlertDocumentBatchList(loopBatchType).BatchTypeID, 0, 0, groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).DocumentBatchID, groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).ShopID) & """>" & groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).BatchNumber & "</a></td>")
+                    strHtml.Append("<td><a " & targetWindow & " href=""" & SetURLNotApprove(groupAlertDocumentBatchList(loopBatchType).BatchTypeID, 0, 0, groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).DocumentBatchID, groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).ShopID) & """>" & groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).BatchNumber & "</a></td>")
                     strHtml.Append("<td>" & groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).InventoryName & "</td>")
                     strHtml.Append("<td>" & groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).BatchDate.ToString("dd/MM/yyyy", InvC) & "</td>")
                     strHtml.Append("<td>" & Server.HtmlEncode(groupAlertDocumentBatchList(loopBatchType).AlertDocumentBatchList(i).BatchNote) & "</td>")
@@ -396,18 +396,18 @@ Public Class _Default
                 strHtml.Append("</tr>")
                 strHtml.Append("</thead>")
                 strHtml.Append("<tbody>")
-                Dim csName As String = ""
+                Dim targetWindow As String = ""
                 For i As Integer = 0 To groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList.Count - 1
                     Select Case groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID
                         Case POSInventoryPOROModule.ObjectType.MonthlySale, POSInventoryPOROModule.ObjectType.DailySale, POSInventoryPOROModule.ObjectType.WeeklySale
-                            csName = "target=""_blank"""
+                            targetWindow = "target=""_blank"""
 
                         Case Else
-                            csName = ""
+                            targetWindow = ""
                     End Select
                     strHtml.Append("<tr>")
                     strHtml.Append("<td style=""text-align:center;"">" & (i + 1) & ".</td>")
-                    strHtml.Append("<td><a " & csName & " href=""" & SetURLNotApprove(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchShopID) & """>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNumber & "</a></td>")
+                    strHtml.Append("<td><a " & targetWindow & " href=""" & SetURLNotApprove(groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ShopID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchID, groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentBatchShopID) & """>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).DocumentNumber & "</a></td>")
                     Select Case groupAlertDocumentFromOtherInventoryList(loopDocType).DocumentTypeID
                         Case POSInventoryPOROModule.ObjectType.Tranfer, POSInventoryPOROModule.ObjectType.TransferWithCost
                             strHtml.Append("<td>" & groupAlertDocumentFromOtherInventoryList(loopDocType).AlertDocumentList(i).ToInventoryName & "</td>")
