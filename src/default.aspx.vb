@@ -47,7 +47,7 @@ Public Class _Default
             ClsWebInventory.Shops.InventoryDefault(objDB, objCnn, staffRoleID, searchList, strShopPermission)
             ClsWebInventory.InventoryUtil.SaveInventoryPhysicalPath(objDB, objCnn, Request.PhysicalApplicationPath)
 
-            Dim listObjcts As List(Of ClsWebInventory.PermissionGroup_Data)
+            Dim listPermissionGroup As List(Of ClsWebInventory.PermissionGroup_Data)
             objInv = New POSInventoryPOROModule.POSInventoryPOROModule(objDB, objCnn, staffID, InvId, langID)
             ReceiveSetting = ClsWebInventory.Shops.GetPropertyValue(objDB, objCnn)
             ClsWebInventory.Shops.ClearCurrentStaffAccessDocument(objDB, objCnn, staffID)
@@ -59,7 +59,7 @@ Public Class _Default
             Dim tmp As String = ""
             objInv.TransferGroup_ListAllTransferGroupDocument(listRequest, listReceive, listReceiveOrder, listTranfer, tmp)
             objInv.AddReduce_CheckAndAutoAddDocumentTypeProperty()
-            listObjcts = ClsWebInventory.Permission.PermissionItemData(objDB, objCnn, staffRoleID, langID)
+            listPermissionGroup = ClsWebInventory.Permission.PermissionItemData(objDB, objCnn, staffRoleID, langID)
 
 
             SetLanguage()
@@ -67,14 +67,14 @@ Public Class _Default
             If Not Me.Page.IsPostBack Then
                 Dim AddInvName As String = ""
                 Dim strHtml As New System.Text.StringBuilder
-                If listObjcts.Count > 0 Then
-                    For cntGrp = 0 To listObjcts.Count - 1
-                        If listObjcts(cntGrp).PermissionItem.Count > 0 Then
+                If listPermissionGroup.Count > 0 Then
+                    For cntGrp = 0 To listPermissionGroup.Count - 1
+                        If listPermissionGroup(cntGrp).PermissionItem.Count > 0 Then
 
                             strHtml.Append("<table style=""width:100%;"">")
                             strHtml.Append("<tr>")
                             strHtml.Append("<td>")
-                            strHtml.Append("<span><b>" & listObjcts(cntGrp).PermissionGroupName & "</span></b></a>")
+                            strHtml.Append("<span><b>" & listPermissionGroup(cntGrp).PermissionGroupName & "</span></b></a>")
                             strHtml.Append("</td>")
                             strHtml.Append("</tr>")
                             strHtml.Append("</table>")
@@ -82,22 +82,22 @@ Public Class _Default
                             strHtml.Append("<table class=""adminform"">")
                             strHtml.Append("<tr>")
                             strHtml.Append("<td>")
-                            For cnt = 0 To listObjcts(cntGrp).PermissionItem.Count - 1
-                                If listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID = 15140 Then
-                                    listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL = listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL.Replace("Purcahse", "Purchase")
+                            For cnt = 0 To listPermissionGroup(cntGrp).PermissionItem.Count - 1
+                                If listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID = 15140 Then
+                                    listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL = listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL.Replace("Purcahse", "Purchase")
                                 End If
                                 Dim customURL As String = ""
-                                If listObjcts(cntGrp).PermissionGroupID <> 24 Or listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID = 15097 Then
+                                If listPermissionGroup(cntGrp).PermissionGroupID <> 24 Or listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID = 15097 Then
                                     customURL = "target=""_blank"""
                                 End If
-                                Select Case listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID
+                                Select Case listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID
                                     Case 15130
 
                                         strHtml.Append("<div style=""float: left;"">")
                                         strHtml.Append("<div class=""icon"">")
-                                        strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=6&RequestDocumentTypeID=6"" " & customURL & ">")
-                                        strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
-                                        strHtml.Append("<span>" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
+                                        strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=6&RequestDocumentTypeID=6"" " & customURL & ">")
+                                        strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
+                                        strHtml.Append("<span>" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
                                         strHtml.Append("</div>")
                                         strHtml.Append("</div>")
 
@@ -105,8 +105,8 @@ Public Class _Default
                                         For cntGrp2 As Integer = 0 To listReceiveOrder.Count - 1
                                             strHtml.Append("<div style=""float: left;"">")
                                             strHtml.Append("<div class=""icon"">")
-                                            strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=" & listReceiveOrder(cntGrp2).DocumentTypeID & "&RequestDocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & """ " & customURL & ">")
-                                            strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listReceiveOrder(cntGrp2).DocumentTypeName & """>")
+                                            strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=" & listReceiveOrder(cntGrp2).DocumentTypeID & "&RequestDocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & """ " & customURL & ">")
+                                            strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listReceiveOrder(cntGrp2).DocumentTypeName & """>")
                                             strHtml.Append("<span>" & listReceiveOrder(cntGrp2).DocumentTypeName & "</span></a>")
                                             strHtml.Append("</div>")
                                             strHtml.Append("</div>")
@@ -115,8 +115,8 @@ Public Class _Default
                                         For cntGrp2 As Integer = 0 To listRequest.Count - 1
                                             strHtml.Append("<div style=""float: left;"">")
                                             strHtml.Append("<div class=""icon"">")
-                                            strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & """ " & customURL & ">")
-                                            strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listRequest(cntGrp2).DocumentTypeName & """>")
+                                            strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & """ " & customURL & ">")
+                                            strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listRequest(cntGrp2).DocumentTypeName & """>")
                                             strHtml.Append("<span>" & listRequest(cntGrp2).DocumentTypeName & "</span></a>")
                                             strHtml.Append("</div>")
                                             strHtml.Append("</div>")
@@ -135,8 +135,8 @@ Public Class _Default
 
                                                 strHtml.Append("<div style=""float: left;"">")
                                                 strHtml.Append("<div class=""icon"">")
-                                                strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & "&RequestDocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & """ " & customURL & ">")
-                                                strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & AddInvName & listRequest(cntGrp2).DocumentTypeName & """>")
+                                                strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & "&RequestDocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & """ " & customURL & ">")
+                                                strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & AddInvName & listRequest(cntGrp2).DocumentTypeName & """>")
                                                 strHtml.Append("<span>" & AddInvName & listRequest(cntGrp2).DocumentTypeName & "</span></a>")
                                                 strHtml.Append("</div>")
                                                 strHtml.Append("</div>")
@@ -148,8 +148,8 @@ Public Class _Default
                                         For cntGrp2 As Integer = 0 To listReceiveOrder.Count - 1
                                             strHtml.Append("<div style=""float: left;"">")
                                             strHtml.Append("<div class=""icon"">")
-                                            strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=" & listTranfer(cntGrp2).DocumentTypeID & "&RequestDocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & "&TranferDocumentTypeID=" & listReceiveOrder(cntGrp2).DocumentTypeID & """ " & customURL & ">")
-                                            strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listTranfer(cntGrp2).DocumentTypeName & """>")
+                                            strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=" & listTranfer(cntGrp2).DocumentTypeID & "&RequestDocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & "&TranferDocumentTypeID=" & listReceiveOrder(cntGrp2).DocumentTypeID & """ " & customURL & ">")
+                                            strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listTranfer(cntGrp2).DocumentTypeName & """>")
                                             strHtml.Append("<span>" & listTranfer(cntGrp2).DocumentTypeName & "</span></a>")
                                             strHtml.Append("</div>")
                                             strHtml.Append("</div>")
@@ -161,9 +161,9 @@ Public Class _Default
 
                                             strHtml.Append("<div style=""float: left;"">")
                                             strHtml.Append("<div class=""icon"">")
-                                            strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
-                                            strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
-                                            strHtml.Append("<span>" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
+                                            strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
+                                            strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
+                                            strHtml.Append("<span>" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
                                             strHtml.Append("</div>")
                                             strHtml.Append("</div>")
 
@@ -176,9 +176,9 @@ Public Class _Default
 
                                             strHtml.Append("<div style=""float: left;"">")
                                             strHtml.Append("<div class=""icon"">")
-                                            strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
-                                            strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
-                                            strHtml.Append("<span>" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
+                                            strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
+                                            strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
+                                            strHtml.Append("<span>" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
                                             strHtml.Append("</div>")
                                             strHtml.Append("</div>")
 
@@ -190,9 +190,9 @@ Public Class _Default
                                         For cntGrp2 As Integer = 0 To listReceiveOrder.Count - 1
                                             strHtml.Append("<div style=""float: left;"">")
                                             strHtml.Append("<div class=""icon"">")
-                                            strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=46&RequestDocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & """ " & customURL & ">")
-                                            strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
-                                            strHtml.Append("<span>" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
+                                            strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=46&RequestDocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & """ " & customURL & ">")
+                                            strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
+                                            strHtml.Append("<span>" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
                                             strHtml.Append("</div>")
                                             strHtml.Append("</div>")
                                         Next
@@ -201,23 +201,23 @@ Public Class _Default
                                         For cntGrp2 As Integer = 0 To listReceiveOrder.Count - 1
                                             strHtml.Append("<div style=""float: left;"">")
                                             strHtml.Append("<div class=""icon"">")
-                                            strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=47&RequestDocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & "&TranferDocumentTypeID=46"" " & customURL & ">")
-                                            strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
-                                            strHtml.Append("<span>" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
+                                            strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & "&DocumentTypeID=47&RequestDocumentTypeID=" & listRequest(cntGrp2).DocumentTypeID & "&TranferDocumentTypeID=46"" " & customURL & ">")
+                                            strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
+                                            strHtml.Append("<span>" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
                                             strHtml.Append("</div>")
                                             strHtml.Append("</div>")
                                         Next
 
 
                                     Case Else
-                                        Select Case listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID
+                                        Select Case listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID
                                             Case ClsWebInventory.Permission.ObjectType.MonthlySale
                                                 If ReceiveSetting.HasPrefinishFeature <> 0 Then
                                                     strHtml.Append("<div style=""float: left;"">")
                                                     strHtml.Append("<div class=""icon"">")
-                                                    strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
-                                                    strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
-                                                    strHtml.Append("<span>" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
+                                                    strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
+                                                    strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
+                                                    strHtml.Append("<span>" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
                                                     strHtml.Append("</div>")
                                                     strHtml.Append("</div>")
                                                 End If
@@ -227,9 +227,9 @@ Public Class _Default
                                                     customURL = "target=""_blank"""
                                                     strHtml.Append("<div style=""float: left;"">")
                                                     strHtml.Append("<div class=""icon"">")
-                                                    strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
-                                                    strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
-                                                    strHtml.Append("<span>" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
+                                                    strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
+                                                    strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
+                                                    strHtml.Append("<span>" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
                                                     strHtml.Append("</div>")
                                                     strHtml.Append("</div>")
                                                 End If
@@ -238,9 +238,9 @@ Public Class _Default
                                                 If ReceiveSetting.HasTemplateFeature = 1 Then
                                                     strHtml.Append("<div style=""float: left;"">")
                                                     strHtml.Append("<div class=""icon"">")
-                                                    strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
-                                                    strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
-                                                    strHtml.Append("<span>" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
+                                                    strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
+                                                    strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
+                                                    strHtml.Append("<span>" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
                                                     strHtml.Append("</div>")
                                                     strHtml.Append("</div>")
                                                 End If
@@ -249,18 +249,18 @@ Public Class _Default
 
                                                 strHtml.Append("<div style=""float: left;"">")
                                                 strHtml.Append("<div class=""icon"">")
-                                                strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
-                                                strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
-                                                strHtml.Append("<span>" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
+                                                strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
+                                                strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
+                                                strHtml.Append("<span>" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
                                                 strHtml.Append("</div>")
                                                 strHtml.Append("</div>")
 
                                             Case Else
                                                 strHtml.Append("<div style=""float: left;"">")
                                                 strHtml.Append("<div class=""icon"">")
-                                                strHtml.Append("<a href=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
-                                                strHtml.Append("<img src=""images/icon/" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
-                                                strHtml.Append("<span>" & listObjcts(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
+                                                strHtml.Append("<a href=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemURL & pms_url & """ " & customURL & ">")
+                                                strHtml.Append("<img src=""images/icon/" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemID & ".png"" alt=""" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & """>")
+                                                strHtml.Append("<span>" & listPermissionGroup(cntGrp).PermissionItem(cnt).PermissionItemName & "</span></a>")
                                                 strHtml.Append("</div>")
                                                 strHtml.Append("</div>")
                                         End Select
